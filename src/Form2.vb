@@ -19,6 +19,10 @@ Public Class Form2
 
     End Sub
     Private Sub Form2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        screenx = Screen.PrimaryScreen.Bounds.Width
+        screeny = Screen.PrimaryScreen.Bounds.Height
+        f1 = New Font("Arial", 16, FontStyle.Bold)
+        myBrushnew = New SolidBrush(Color.Black)
         Me.Location = New Point(0, 0)
         Size = New Size(screenx, screeny)
         Timer1.Enabled = True
