@@ -7,7 +7,7 @@ Public Class Form2
     Dim f As Font
     Dim f1 As Font
     Dim screenx, screeny, point2x, point2y As Integer
-    Dim i As Double
+    Dim i As Double = 0.6
 
     Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         If e.Button = MouseButtons.Left Then

@@ -25,6 +25,12 @@ Public Class Form2Tests
     <TearDown> Public Sub ReleaseButtons()
         Xdo("mouseup 1 mouseup 3")
         If Not form.IsDisposed Then form.Close()
+        ' A release on no window leaves the button held for Windows Forms: click both on a blank one.
+        Using blank As New Form With {.FormBorderStyle = FormBorderStyle.None, .Bounds = Screen.PrimaryScreen.Bounds}
+            blank.Show()
+            Xdo("mousedown 1 mouseup 1 mousedown 3 mouseup 3")
+            WaitFor(Function() Control.MouseButtons = MouseButtons.None)
+        End Using
     End Sub
 
     <Test> Public Sub OverlayCoversPrimaryScreen()
@@ -35,5 +41,13 @@ Public Class Form2Tests
         Xdo("mousemove 200 200 mousedown 3")
         Assert.That(WaitFor(Function() form.IsDisposed), [Is].True)
         Assert.That(IO.File.Exists("screenshot.png"), [Is].False)
+    End Sub
+
+    <Test> Public Sub LeftPressFadesToQuarterEachTime()
+        Xdo("mousemove 200 200 mousedown 1")
+        Assert.That(WaitFor(Function() Math.Abs(form.Opacity - 0.25) < 0.01), [Is].True)
+        Xdo("mouseup 1 mousedown 1")
+        Assert.That(WaitFor(Function() form.Opacity > 0.5), [Is].True)
+        Assert.That(WaitFor(Function() Math.Abs(form.Opacity - 0.25) < 0.01), [Is].True)
     End Sub
 End Class
