@@ -1,9 +1,9 @@
 Public Class Form2Tests
     Dim form As Form2
 
-    ' Runs xdotool with the given words, as a user's mouse would act.
+    ' Runs xdotool with the given words, as a user's mouse would act, for five seconds at most.
     Private Shared Sub Xdo(ByVal args As String)
-        Diagnostics.Process.Start("xdotool", args).WaitForExit()
+        Diagnostics.Process.Start("xdotool", args).WaitForExit(5000)
     End Sub
 
     ' Pumps the form's messages until the condition holds or five seconds pass.
@@ -24,22 +24,21 @@ Public Class Form2Tests
 
     <TearDown> Public Sub ReleaseButtons()
         Xdo("mouseup 1 mouseup 3")
+        WaitFor(Function() form.IsDisposed OrElse Control.MouseButtons = MouseButtons.None)
         If Not form.IsDisposed Then form.Close()
-        ' A release on no window leaves the button held for Windows Forms: click both on a blank one.
-        Using blank As New Form With {.FormBorderStyle = FormBorderStyle.None, .Bounds = Screen.PrimaryScreen.Bounds}
-            blank.Show()
-            Xdo("mousedown 1 mouseup 1 mousedown 3 mouseup 3")
-            WaitFor(Function() Control.MouseButtons = MouseButtons.None)
-        End Using
     End Sub
 
     <Test> Public Sub OverlayCoversPrimaryScreen()
         Assert.That(form.Bounds, [Is].EqualTo(Screen.PrimaryScreen.Bounds))
     End Sub
 
-    <Test> Public Sub RightPressClosesWithoutSaving()
-        Xdo("mousemove 200 200 mousedown 3")
-        Assert.That(WaitFor(Function() form.IsDisposed), [Is].True)
+    ' Run as its own program: Windows Forms keeps a button held that was released after its window closed.
+    <Test> Public Sub RightPressEndsProgramWithoutSaving()
+        form.Close()
+        Application.DoEvents()
+        Dim program = Diagnostics.Process.Start("mono", GetType(Form2).Assembly.Location)
+        Xdo("search --sync --onlyvisible --name ""Screenshot Area"" mousemove 200 200 mousedown 3")
+        Assert.That(program.WaitForExit(5000), [Is].True)
         Assert.That(IO.File.Exists("screenshot.png"), [Is].False)
     End Sub
 
