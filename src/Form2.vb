@@ -18,6 +18,22 @@ Public Class Form2
         Timer2.Enabled = True
 
     End Sub
+    Private Sub Form2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+        If isDrag Then
+            isDrag = False
+            Dim owner As Control = DirectCast(sender, Control)
+            point2x = owner.PointToScreen(New Point(e.X, e.Y)).X
+            point2y = owner.PointToScreen(New Point(e.X, e.Y)).Y
+            theRectangle = Rectangle.FromLTRB(Math.Min(startPoint.X, point2x), Math.Min(startPoint.Y, point2y), Math.Max(startPoint.X, point2x), Math.Max(startPoint.Y, point2y))
+            If theRectangle.Width > 0 AndAlso theRectangle.Height > 0 Then
+                Me.Hide()
+                Dim bmp As New Bitmap(theRectangle.Width, theRectangle.Height)
+                Graphics.FromImage(bmp).CopyFromScreen(theRectangle.Location, Point.Empty, theRectangle.Size)
+                bmp.Save("screenshot.png", ImageFormat.Png)
+                Me.Close()
+            End If
+        End If
+    End Sub
     Private Sub Form2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         screenx = Screen.PrimaryScreen.Bounds.Width
         screeny = Screen.PrimaryScreen.Bounds.Height

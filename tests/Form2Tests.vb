@@ -49,4 +49,21 @@ Public Class Form2Tests
         Assert.That(WaitFor(Function() form.Opacity > 0.5), [Is].True)
         Assert.That(WaitFor(Function() Math.Abs(form.Opacity - 0.25) < 0.01), [Is].True)
     End Sub
+
+    <Test> Public Sub DragSavesAreaAndCloses()
+        Xdo("mousemove 300 200 mousedown 1")
+        WaitFor(Function() form.Opacity < 0.3)
+        Xdo("mousemove 100 20 mouseup 1")
+        Assert.That(WaitFor(Function() form.IsDisposed), [Is].True)
+        Using shot As New Bitmap("screenshot.png")
+            Assert.That(shot.Size, [Is].EqualTo(New Size(200, 180)))
+            Assert.That(shot.GetPixel(100, 90).ToArgb(), [Is].Not.EqualTo(Color.White.ToArgb()))
+        End Using
+    End Sub
+
+    <Test> Public Sub ClickWithoutAreaKeepsOverlay()
+        Xdo("mousemove 200 200 click 1")
+        Assert.That(WaitFor(Function() Math.Abs(form.Opacity - 0.25) < 0.01), [Is].True)
+        Assert.That(form.IsDisposed OrElse IO.File.Exists("screenshot.png"), [Is].False)
+    End Sub
 End Class
