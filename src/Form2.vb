@@ -53,8 +53,8 @@ Public Class Form2
     End Sub
     Private Sub Form2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
 
-        Me.CreateGraphics.DrawString(txtcaptareatxt, f1, myBrushnew, (screenx / 2) - 300, 24)
-        Me.CreateGraphics.DrawString(txtcaptareaabort, f1, myBrushnew, (screenx / 2) - 170, 48)
+        e.Graphics.DrawString(txtcaptareatxt, f1, myBrushnew, (screenx / 2) - 300, 24)
+        e.Graphics.DrawString(txtcaptareaabort, f1, myBrushnew, (screenx / 2) - 170, 48)
     End Sub
 
 
